@@ -110,7 +110,9 @@ Public Class ProfilePriceUpdater
         CBDev.Checked = My.Settings.cbDev
         cbMaps.Checked = My.Settings.cbUpdateMaps
 
-        If Now.TimeOfDay.TotalMinutes > 1140 Then
+        ' The historical window (see chkTimer_Tick) is left out of the 19:00 exit, so that a start
+        ' inside it reaches the tick.
+        If Now.TimeOfDay.TotalMinutes > 1140 And Not (Now.TimeOfDay.TotalMinutes > 1199 And Now.TimeOfDay.TotalMinutes < 1380) Then
             LogEvent("After 1900 - exiting application")
             Application.Exit()
         Else
@@ -257,6 +259,7 @@ Public Class ProfilePriceUpdater
                 Dim reader As New StreamReader(webStream)
 
                 Dim Data As String = reader.ReadToEnd
+                myWebResponse.Close()
                 Dim Lines As String()
                 ' Lines are split on CR only, so each following line keeps a leading LF. Trim
                 ' removes it from the date, and ToPrice's whitespace allowance covers the price
@@ -376,6 +379,7 @@ Public Class ProfilePriceUpdater
                 Dim reader As New StreamReader(webStream)
 
                 Dim Data As String = reader.ReadToEnd
+                myWebResponse.Close()
                 Dim Lines As String()
                 Lines = Data.Split(New Char() {Chr(13)})
                 Dim SDateYesterday As String
@@ -613,6 +617,7 @@ Skip:
 
 
                 Dim Data As String = reader.ReadToEnd
+                myWebResponse.Close()
                 Lines = Split(Data, Chr(13), , vbBinaryCompare)
                 For iCounter As Integer = 4 To UBound(Lines)
                     Values = Lines(iCounter).Split(",")

@@ -15,16 +15,15 @@ Namespace Microsoft.SqlServer.Management.Common
         End Sub
 
         Public Function ExecuteNonQuery(ByVal sqlCommand As String) As Integer
-            If connection.State = ConnectionState.Closed Then connection.Open()
             Dim total As Integer = 0
-            For Each batch As String In Regex.Split(sqlCommand, "^[ \t]*GO[ \t]*\r?$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-                If batch.Trim.Length = 0 Then Continue For
-                Try
-                    total += New SqlCommand(batch, connection).ExecuteNonQuery()
-                Catch ex As SqlException
-                    Throw New Exception("An exception occurred while executing a Transact-SQL statement or batch.", ex)
-                End Try
-            Next
+            Try
+                If connection.State = ConnectionState.Closed Then connection.Open()
+                For Each batch As String In Regex.Split(sqlCommand, "^[ \t]*GO[ \t]*\r?$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                    If batch.Trim.Length > 0 Then total += New SqlCommand(batch, connection).ExecuteNonQuery()
+                Next
+            Catch ex As SqlException
+                Throw New Exception("An exception occurred while executing a Transact-SQL statement or batch.", ex)
+            End Try
             Return total
         End Function
     End Class
