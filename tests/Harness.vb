@@ -75,7 +75,7 @@ Public Class Harness
                 Dim window As String = ""
                 While window = "" And Not updater.HasExited
                     Threading.Thread.Sleep(300)
-                    window = Tool("xdotool", "search --name ""BelnoRex Price Updater""")
+                    window = Tool("xdotool", "search --onlyvisible --name ""BelnoRex Price Updater""")
                 End While
                 For Each point As String In clicks.Split(" "c)
                     Tool("xdotool", "mousemove --window " & window.Split(ChrW(10))(0) & " " & point.Replace(",", " ") & " click 1")
