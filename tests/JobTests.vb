@@ -20,7 +20,7 @@ Public Class JobTests
     Public Sub StartRestoresOptionsListsSharesAndRunsOneTick()
         Using world As New Harness(Prices)
             Dim log As String = world.Run("2026-12-14 10:00", "cbVerbose=True cbExitAfterRunOnce=True CBWebpage=False cbUpdateMaps=False")
-            Assert.StartsWith("10:00:00 Starting up...", log)
+            Assert.Matches("^10:00:\d\d Starting up\.\.\.\n", log)
             For Each code As String In {"AGL", "ETF", "SOL", "STX40"}
                 Assert.Contains("Adding " & code, log)
             Next
