@@ -34,6 +34,8 @@ Public Class ProfilePriceUpdater
         ' This window runs from just before 20:00 until 23:00. It must be tested before the 1140
         ' (19:00) exit below, because that test is also true in this window.
         If Now.TimeOfDay.TotalMinutes > 1199 And Now.TimeOfDay.TotalMinutes < 1380 Then
+            ' As below, the timer is off while the run pumps events. The run ends by exiting.
+            chkTimer.Enabled = False
             txtLog.Text &= "Updating historical prices using chart." & vbCrLf.ToString
             txtLog.ScrollToCaret()
             UpdateHistoricalPricesChart()
@@ -160,7 +162,7 @@ Public Class ProfilePriceUpdater
             For Each fi In aryFi
                 Try
                     Dim objIOFile As FileInfo = New FileInfo(fi.FullName)
-                    Dim strScript As String = objIOFile.OpenText.ReadToEnd
+                    Dim strScript As String = File.ReadAllText(objIOFile.FullName)
                     connection = New SqlConnection(sConnectionStringiTradeAdmin)
                     Dim server As Server = New Server(New ServerConnection(connection))
                     Dim serverconn As ServerConnection = New ServerConnection(connection)
@@ -168,7 +170,7 @@ Public Class ProfilePriceUpdater
                     ' plain SqlCommand rejects.
                     serverconn.ExecuteNonQuery(strScript)
                 Catch ex As Exception
-                    LogEvent(ex.Message & " " & ex.InnerException.Message)
+                    LogEvent(ex.Message & " " & ex.InnerException?.Message)
                 End Try
             Next
             LogEvent("Done! Updating Maps tables")
@@ -205,6 +207,7 @@ Public Class ProfilePriceUpdater
             connection.Close()
         Catch ex As Exception
             LogEvent(ex.Message)
+            If Not connection Is Nothing Then connection.Close()
         End Try
         LogEvent("Done Refreshing Share Code List")
     End Sub
@@ -348,6 +351,7 @@ Public Class ProfilePriceUpdater
                 End If
             Catch ex As Exception
                 LogEvent(ex.Message)
+                If Not connection Is Nothing Then connection.Close()
             End Try
         Next
         Application.DoEvents()
@@ -460,6 +464,7 @@ Public Class ProfilePriceUpdater
                 End If
             Catch ex As Exception
                 LogEvent(ex.Message)
+                If Not connection Is Nothing Then connection.Close()
             End Try
         Next
         Application.DoEvents()
@@ -514,6 +519,7 @@ Public Class ProfilePriceUpdater
                 Dim reader As New StreamReader(webStream)
 
                 Dim Data As String = reader.ReadToEnd
+                myWebResponse.Close()
                 ' Fields are counted by commas from the end of the whole response, and line breaks
                 ' do not separate fields. After the removals below, LastPrice is the third field
                 ' from the end and sCurrentPrice the ninth. A response with too few commas makes
@@ -581,6 +587,7 @@ Public Class ProfilePriceUpdater
 Skip:
             Catch ex As Exception
                 LogEvent(ex.Message)
+                If Not connection Is Nothing Then connection.Close()
             End Try
         Next
     End Sub
@@ -660,8 +667,11 @@ Skip:
         command.Parameters.AddWithValue("@Price", iLastTradePrice)
 
         connection.Open()
-        command.ExecuteReader()
-        connection.Close()
+        Try
+            command.ExecuteReader()
+        Finally
+            connection.Close()
+        End Try
         Application.DoEvents()
     End Sub
     Private Sub UpdateCurrentPricesWebpage()
@@ -702,6 +712,7 @@ Skip:
             Dim reader As New StreamReader(webStream)
 
             Dim Data As String = reader.ReadToEnd
+            myWebResponse.Close()
             Dim Lines As String()
             Dim Values As String()
             Dim LastTradePrice, LastTradeVolume, HighPrice, LowPrice, CurrentlyApplicable As Integer
@@ -781,8 +792,11 @@ LoopEnd:
 
 
         connection.Open()
-        command.ExecuteReader()
-        connection.Close()
+        Try
+            command.ExecuteReader()
+        Finally
+            connection.Close()
+        End Try
 
     End Sub
 

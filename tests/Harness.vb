@@ -54,9 +54,9 @@ Public Class Harness
     ''' <summary>
     ''' Runs the program at the time (yyyy-MM-dd HH:mm) with the options given as setting=value, waits
     ''' for it to exit and returns that day's log. Clicks are window points: the user's clicks once
-    ''' the window is up.
+    ''' the window is up. The clock runs speed times as fast as real time.
     ''' </summary>
-    Public Function Run(ByVal time As String, ByVal options As String, Optional ByVal clicks As String = "", Optional ByVal culture As String = "en_US.UTF-8") As String
+    Public Function Run(ByVal time As String, ByVal options As String, Optional ByVal clicks As String = "", Optional ByVal culture As String = "en_US.UTF-8", Optional ByVal speed As Integer = 1) As String
         Dim program As String = Path.Combine(Root, "src", "bin", Build, "net48")
         For Each file As String In Directory.GetFiles(program)
             IO.File.Copy(file, Path.Combine(Folder, Path.GetFileName(file)), True)
@@ -68,7 +68,7 @@ Public Class Harness
             text = Regex.Replace(text, "(<setting name=""" & nameValue(0) & """ serializeAs=""String"">\s*<value>)[^<]*", "${1}" & nameValue(1))
         Next
         IO.File.WriteAllText(config, text)
-        Dim start As New ProcessStartInfo("faketime", "-f ""@" & time & ":00"" mono ClosePriceUpdater.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False}
+        Dim start As New ProcessStartInfo("faketime", "-f ""@" & time & ":00" & If(speed = 1, "", " x" & speed) & """ mono ClosePriceUpdater.exe") With {.WorkingDirectory = Folder, .UseShellExecute = False}
         start.EnvironmentVariables("LANG") = culture
         Using updater As Process = Process.Start(start)
             If clicks <> "" Then

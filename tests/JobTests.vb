@@ -117,9 +117,12 @@ Public Class JobTests
 
     <Fact>
     Public Sub HistoricalInsertsEveryRowInTheEveningAndExits()
-        Using world As New Harness(Prices)
-            Dim log As String = world.Run("2026-12-14 20:30", "cbExitAfterRunOnce=True")
-            Assert.Equal("7", world.Query("HistoricalWatchlist", "select count(*) from HistoricalPrice"))
+        ' Sixty more days of AGL, and the clock at sixty times its speed, so that the 60-second timer
+        ' comes due while the run is still inserting.
+        Dim autumn As String = String.Concat(Enumerable.Range(0, 60).Select(Function(day) vbLf & "AGL," & New Date(2026, 10, 1).AddDays(day).ToString("yyyy-MM-dd") & ",100,120,95,100,2000,2"))
+        Using world As New Harness(Prices & autumn)
+            Dim log As String = world.Run("2026-12-14 20:30", "cbExitAfterRunOnce=True", speed:=60)
+            Assert.Equal("67", world.Query("HistoricalWatchlist", "select count(*) from HistoricalPrice"))
             Assert.Equal("115", world.Query("HistoricalWatchlist", "select Price from HistoricalPrice where SecCde = 'AGL' and [Date] like '2026-12-11%'"))
             Assert.Contains("Finished updating historical prices, exiting application", log)
         End Using
