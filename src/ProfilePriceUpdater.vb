@@ -237,19 +237,19 @@ Public Class ProfilePriceUpdater
 
         Dim DateYesterday As DateTime
         Dim LastTradePrice As String = "1"
-        Dim ClosePrice As String
+        Dim symbol As String
         Dim sSQL As String
         ' The chart service is asked for two prices per code. Lines containing "#" are skipped,
         ' field 0 is the date and field 4 the price. The price is taken only from a row dated the
         ' previous trading day. On Monday that row must be 3 calendar days old (Friday). Tuesday
         ' to Friday it must be 1 day old. Nothing is taken on weekends. If several rows match, the
         ' last one wins.
-        For Each ClosePrice In ShareCodes
+        For Each symbol In ShareCodes
             Try
                 ' "1" marks that no row matched. A price that is literally "1" is therefore never
                 ' written.
                 LastTradePrice = "1"
-                Dim srcThisURL As String = srcURLChart & ClosePrice.Trim & "&numprices=2"
+                Dim srcThisURL As String = srcURLChart & symbol.Trim & "&numprices=2"
                 Dim objWebRequest As WebRequest = WebRequest.Create(srcThisURL)
                 If CBUseProxy.Checked Then
                     Dim prxInternet As New WebProxy(TBProxyServer.Text, Integer.Parse(TBProxyPort.Text))
@@ -268,12 +268,12 @@ Public Class ProfilePriceUpdater
                 ' removes it from the date, and ToPrice's whitespace allowance covers the price
                 ' field.
                 Lines = Data.Split(New Char() {Chr(13)})
-                For Each susp As String In Lines
-                    If InStr(susp, "#") > 0 Then
+                For Each Line As String In Lines
+                    If InStr(Line, "#") > 0 Then
                     Else
 
                         Dim Values As String()
-                        Values = susp.Split(New Char() {","})
+                        Values = Line.Split(New Char() {","})
 
                         ' Only two fields are checked, but field 4 is read. A shorter row throws,
                         ' and the Catch skips the whole symbol.
@@ -299,7 +299,7 @@ Public Class ProfilePriceUpdater
                     End If
                 Next
                 If Not LastTradePrice.Equals("1") Then
-                    LogEvent("Updating yesterday's closing price for : " & ClosePrice & " = " & LastTradePrice & " - " & vbCrLf)
+                    LogEvent("Updating yesterday's closing price for : " & symbol & " = " & LastTradePrice & " - " & vbCrLf)
 
                     connection = New SqlConnection(sConnectionStringWatchlist)
                     connection.Open()
@@ -314,13 +314,13 @@ Public Class ProfilePriceUpdater
                     ' The timestamp is passed as text in the current culture's format, not as a
                     ' DateTime.
                     command.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command.ExecuteNonQuery()
                     Dim command2 As SqlCommand = New SqlCommand(sSqlDelayed, connection)
                     command.CommandType = CommandType.Text
                     command2.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                     command2.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command2.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command2.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command2.ExecuteNonQuery()
                     connection.Close()
 
@@ -333,13 +333,13 @@ Public Class ProfilePriceUpdater
                         commandDev.CommandType = CommandType.Text
                         commandDev.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                         commandDev.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                        commandDev.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                        commandDev.Parameters.AddWithValue("@Symbol", symbol.Trim)
                         commandDev.ExecuteNonQuery()
                         Dim command2Dev As SqlCommand = New SqlCommand(sSqlDelayedDev, connection)
                         command2Dev.CommandType = CommandType.Text
                         command2Dev.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                         command2Dev.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                        command2Dev.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                        command2Dev.Parameters.AddWithValue("@Symbol", symbol.Trim)
                         command2Dev.ExecuteNonQuery()
                         connection.Close()
                     End If
@@ -365,12 +365,12 @@ Public Class ProfilePriceUpdater
 
         Dim DateYesterday As DateTime
         Dim LastTradePrice As String = "1"
-        Dim ClosePrice As String
+        Dim symbol As String
         Dim sSQL As String
-        For Each ClosePrice In ShareCodes
+        For Each symbol In ShareCodes
             Try
                 LastTradePrice = "1"
-                Dim srcThisURL As String = srcURLChart & ClosePrice.Trim & "&numprices=2"
+                Dim srcThisURL As String = srcURLChart & symbol.Trim & "&numprices=2"
                 Dim objWebRequest As WebRequest = WebRequest.Create(srcThisURL)
                 If CBUseProxy.Checked Then
                     Dim prxInternet As New WebProxy(TBProxyServer.Text, Integer.Parse(TBProxyPort.Text))
@@ -387,12 +387,12 @@ Public Class ProfilePriceUpdater
                 Dim Lines As String()
                 Lines = Data.Split(New Char() {Chr(13)})
                 Dim SDateYesterday As String
-                For Each susp As String In Lines
-                    If InStr(susp, "#") > 0 Then
+                For Each Line As String In Lines
+                    If InStr(Line, "#") > 0 Then
                     Else
 
                         Dim Values As String()
-                        Values = susp.Split(New Char() {","})
+                        Values = Line.Split(New Char() {","})
 
                         If Values.Length > 1 Then
                             SDateYesterday = Values(0).Trim
@@ -415,7 +415,7 @@ Public Class ProfilePriceUpdater
                     End If
                 Next
                 If Not LastTradePrice.Equals("1") Then
-                    LogEvent("Updating yesterday's closing price for : " & ClosePrice & " = " & LastTradePrice & " - " & vbCrLf)
+                    LogEvent("Updating yesterday's closing price for : " & symbol & " = " & LastTradePrice & " - " & vbCrLf)
 
                     connection = New SqlConnection(sConnectionStringWatchlist)
                     connection.Open()
@@ -426,14 +426,14 @@ Public Class ProfilePriceUpdater
                     command.CommandType = CommandType.Text
                     command.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                     command.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command.ExecuteNonQuery()
                     Dim command2 As SqlCommand = New SqlCommand(sSqlDelayed2, connection)
                     command.CommandType = CommandType.Text
                     command.CommandType = CommandType.Text
                     command2.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                     command2.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command2.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command2.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command2.ExecuteNonQuery()
                     connection.Close()
 
@@ -446,13 +446,13 @@ Public Class ProfilePriceUpdater
                         commandDev.CommandType = CommandType.Text
                         commandDev.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                         commandDev.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                        commandDev.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                        commandDev.Parameters.AddWithValue("@Symbol", symbol.Trim)
                         commandDev.ExecuteNonQuery()
                         Dim command2Dev As SqlCommand = New SqlCommand(sSqlDelayedDev, connection)
                         command2Dev.CommandType = CommandType.Text
                         command2Dev.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                         command2Dev.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                        command2Dev.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                        command2Dev.Parameters.AddWithValue("@Symbol", symbol.Trim)
                         command2Dev.ExecuteNonQuery()
                         connection.Close()
                     End If
@@ -478,8 +478,8 @@ Public Class ProfilePriceUpdater
         Dim LastPrice As String
         ' This Short holds comma positions, so a response longer than 32767 characters overflows
         ' it and the symbol is skipped by the Catch.
-        Dim LastTradeDateTime As Short
-        Dim sCurrentPrice, ClosePrice As String
+        Dim commaPosition As Short
+        Dim sCurrentPrice, symbol As String
 
         ' Weekends and times after 18:00 are skipped. The share list is refreshed on every call
         ' that gets past these checks.
@@ -494,17 +494,17 @@ Public Class ProfilePriceUpdater
         End If
         RefreshShareCodes()
 
-        For Each ClosePrice In ShareCodes
+        For Each symbol In ShareCodes
             Try
-                Dim trimmedSymbol As String = ClosePrice.Trim
+                Dim trimmedSymbol As String = symbol.Trim
                 ' InStr matches any substring of this list. For example "stx" or "green" are
                 ' skipped as well as the three full codes.
-                Dim skipPosition As Integer = InStr("bgreen,stx40,stxfin", ClosePrice.ToLower)
+                Dim skipPosition As Integer = InStr("bgreen,stx40,stxfin", symbol.ToLower)
                 If skipPosition > 0 Then GoTo Skip
                 If CBVerbose.Checked Then
-                    LogEvent("Updating " & ClosePrice.ToString)
+                    LogEvent("Updating " & symbol.ToString)
                 End If
-                Dim srcThisURL As String = srcURLChart & ClosePrice.Trim & "&numprices=2"
+                Dim srcThisURL As String = srcURLChart & symbol.Trim & "&numprices=2"
 
                 Dim objWebRequest As WebRequest = WebRequest.Create(srcThisURL)
                 If CBUseProxy.Checked Then
@@ -525,30 +525,30 @@ Public Class ProfilePriceUpdater
                 ' from the end and sCurrentPrice the ninth. A response with too few commas makes
                 ' Remove get -1 and throw, which skips the symbol. Only the first LastIndexOf is
                 ' checked.
-                LastTradeDateTime = Data.LastIndexOf(",")
-                If Not LastTradeDateTime = -1 Then
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    LastPrice = Data.Substring(LastTradeDateTime + 1)
+                commaPosition = Data.LastIndexOf(",")
+                If Not commaPosition = -1 Then
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    LastPrice = Data.Substring(commaPosition + 1)
 
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
 
-                    Data = Data.Remove(LastTradeDateTime)
-                    LastTradeDateTime = Data.LastIndexOf(",")
-                    sCurrentPrice = Data.Substring(LastTradeDateTime + 1)
+                    Data = Data.Remove(commaPosition)
+                    commaPosition = Data.LastIndexOf(",")
+                    sCurrentPrice = Data.Substring(commaPosition + 1)
                     If CBVerbose.Checked Then
-                        LogEvent(ClosePrice & " = " & LastPrice & " - " & sCurrentPrice)
+                        LogEvent(symbol & " = " & LastPrice & " - " & sCurrentPrice)
                     End If
 
                     connection = New SqlConnection(sConnectionStringWatchlist)
@@ -561,7 +561,7 @@ Public Class ProfilePriceUpdater
                     command2.Parameters.AddWithValue("@LastTradePrice", ToPrice(sCurrentPrice))
                     command2.Parameters.AddWithValue("@ClosePrice", ToPrice(LastPrice))
                     command2.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command2.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command2.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     If CBVerbose.Checked Then
                         LogEvent(command2.CommandText)
                     End If
@@ -572,7 +572,7 @@ Public Class ProfilePriceUpdater
                     command.Parameters.AddWithValue("@LastTradePrice", ToPrice(sCurrentPrice))
                     command.Parameters.AddWithValue("@ClosePrice", ToPrice(LastPrice))
                     command.Parameters.AddWithValue("@LastUpdated", CStr(Now))
-                    command.Parameters.AddWithValue("@Symbol", ClosePrice.Trim)
+                    command.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     If CBVerbose.Checked Then
                         LogEvent(command.CommandText)
                     End If
@@ -716,7 +716,7 @@ Skip:
             Dim Lines As String()
             Dim Values As String()
             Dim LastTradePrice, LastTradeVolume, HighPrice, LowPrice, CurrentlyApplicable As Integer
-            Dim LastTradeTime, ClosePrice, ClosingPrice As String
+            Dim LastTradeTime, symbol, ClosingPrice As String
             Dim LastTradeDateTime As DateTime
             Lines = Data.Split(New Char() {Chr(13)})
             If CBVerbose.Checked Then
@@ -725,7 +725,7 @@ Skip:
             ' loop, so the remaining lines in the response are not written.
             For Each Line As String In Lines
                 Values = Line.Split(New Char() {","})
-                ClosePrice = Values(0).Trim
+                symbol = Values(0).Trim
                 ' The length is taken before Trim, so a leftover LF alone (length 1) or a blank
                 ' trailing line is skipped.
                 If Values(0).ToString.Length < 3 Then
@@ -734,7 +734,7 @@ Skip:
                 End If
 
                 ' This skips the header row.
-                If ClosePrice.Equals("Symbol") Then Continue For
+                If symbol.Equals("Symbol") Then Continue For
                 ' Implicit String-to-Integer conversion. A value like "12.5" is rounded, and
                 ' non-numeric text throws.
                 LastTradePrice = Values(1)
@@ -750,11 +750,11 @@ Skip:
                 HighPrice = Values(4)
                 LowPrice = Values(5)
                 If CBVerbose.Checked Then
-                    LogEvent("Updating " & ClosePrice & " " & LastTradeDateTime & " " & LastTradePrice & " " & LastTradeVolume & " " & HighPrice & " " & LowPrice)
+                    LogEvent("Updating " & symbol & " " & LastTradeDateTime & " " & LastTradePrice & " " & LastTradeVolume & " " & HighPrice & " " & LowPrice)
                 End If
-                UpdateData(sConnectionStringWatchlist, ClosePrice, LastTradeDateTime, LastTradePrice, LastTradeVolume, HighPrice, LowPrice)
+                UpdateData(sConnectionStringWatchlist, symbol, LastTradeDateTime, LastTradePrice, LastTradeVolume, HighPrice, LowPrice)
                 If CBDev.Checked Then
-                    UpdateData(sConnectionStringWatchlistDev, ClosePrice, LastTradeDateTime, LastTradePrice, LastTradeVolume, HighPrice, LowPrice)
+                    UpdateData(sConnectionStringWatchlistDev, symbol, LastTradeDateTime, LastTradePrice, LastTradeVolume, HighPrice, LowPrice)
                 End If
 
 LoopEnd:
@@ -847,9 +847,7 @@ LoopEnd:
         Dim success As Boolean = False
         Dim aryError(4) As String
 
-        ' YYMMDD returns a four-digit year followed by a two-digit month and day, for example year
-        ' + "0307".
-        Dim Filename As String = My.Settings.LogfileNameBase & YYMMDD() & ".log"
+        Dim Filename As String = My.Settings.LogfileNameBase & YYYYMMDD() & ".log"
         Try
             Dim ClosePricesLog = New StreamWriter(Filename, True)
             strData = HHMMSS() & " " & strData
@@ -896,22 +894,22 @@ LoopEnd:
         Return (sTime)
     End Function
 
-    Function YYMMDD()
+    Function YYYYMMDD()
 
-        Dim YYYYMMDD As String = Year(Now)
+        Dim sDate As String = Year(Now)
 
         If Now.Month < 10 Then
-            YYYYMMDD = YYYYMMDD & "0" & Now.Month
+            sDate = sDate & "0" & Now.Month
         Else
-            YYYYMMDD = YYYYMMDD & Now.Month
+            sDate = sDate & Now.Month
         End If
         If Now.Day < 10 Then
-            YYYYMMDD = YYYYMMDD & "0" & DateAndTime.Day(Now)
+            sDate = sDate & "0" & DateAndTime.Day(Now)
         Else
-            YYYYMMDD = YYYYMMDD & Now.Day
+            sDate = sDate & Now.Day
         End If
 
-        Return (YYYYMMDD)
+        Return (sDate)
 
     End Function
     ''' <summary>
