@@ -36,7 +36,7 @@ Public Class ProfilePriceUpdater
         If Now.TimeOfDay.TotalMinutes > 1199 And Now.TimeOfDay.TotalMinutes < 1380 Then
             ' As below, the timer is off while the run pumps events. The run ends by exiting.
             chkTimer.Enabled = False
-            txtLog.Text &= "Updating historical prices using chart." & vbCrLf.ToString
+            txtLog.Text &= "Updating historical prices using chart." & vbCrLf
             txtLog.ScrollToCaret()
             UpdateHistoricalPricesChart()
         Else
@@ -66,13 +66,13 @@ Public Class ProfilePriceUpdater
                 ' A full closing-and-spot update happens only before 09:00. Otherwise the intraday
                 ' close and maps steps run instead.
                 If chkClosingPricesUpdate.Checked And Now.Hour < 9 Then
-                    txtLog.Text &= "Updating closeprices." & vbCrLf.ToString
+                    txtLog.Text &= "Updating closeprices." & vbCrLf
                     txtLog.ScrollToCaret()
                     UpdateClosingAndSpotPrices()
                     chkTimer.Enabled = True
                 Else
                     If cbClosePricesIntraday.Checked Then
-                        txtLog.Text &= "Updating closeprices intraday." & vbCrLf.ToString
+                        txtLog.Text &= "Updating closeprices intraday." & vbCrLf
                         txtLog.ScrollToCaret()
                         UpdateClosingPrices()
                     End If
@@ -91,8 +91,6 @@ Public Class ProfilePriceUpdater
 
     End Sub
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim Exception As Exception
-
         LogEvent("Starting up...")
 
 
@@ -124,9 +122,9 @@ Public Class ProfilePriceUpdater
                 ' The box is in seconds, so 60 becomes 60000 ms. Empty or non-numeric text falls
                 ' back to 10 seconds.
                 chkTimer.Interval = Integer.Parse(txtInterval.Text) * 1000
-            Catch Exception
-                chkTimer.Interval = Convert.ToInt32(10000)
-                LogEvent(Exception.Message)
+            Catch ex As Exception
+                chkTimer.Interval = 10000
+                LogEvent(ex.Message)
             End Try
             ClosingPricesUpdate = True
             RefreshShareCodes()
@@ -161,8 +159,7 @@ Public Class ProfilePriceUpdater
             Dim connection As SqlConnection
             For Each fi In aryFi
                 Try
-                    Dim objIOFile As FileInfo = New FileInfo(fi.FullName)
-                    Dim strScript As String = File.ReadAllText(objIOFile.FullName)
+                    Dim strScript As String = File.ReadAllText(fi.FullName)
                     connection = New SqlConnection(sConnectionStringiTradeAdmin)
                     Dim server As Server = New Server(New ServerConnection(connection))
                     Dim serverconn As ServerConnection = New ServerConnection(connection)
@@ -386,7 +383,6 @@ Public Class ProfilePriceUpdater
                 myWebResponse.Close()
                 Dim Lines As String()
                 Lines = Data.Split(New Char() {Chr(13)})
-                Dim SDateYesterday As String
                 For Each Line As String In Lines
                     If InStr(Line, "#") > 0 Then
                     Else
@@ -395,7 +391,6 @@ Public Class ProfilePriceUpdater
                         Values = Line.Split(New Char() {","})
 
                         If Values.Length > 1 Then
-                            SDateYesterday = Values(0).Trim
                             DateYesterday = DateTime.Parse(Values(0).Trim)
 
                             If (Now.DayOfWeek.ToString.Equals("Monday")) Then
@@ -484,25 +479,23 @@ Public Class ProfilePriceUpdater
         ' Weekends and times after 18:00 are skipped. The share list is refreshed on every call
         ' that gets past these checks.
         If (Now.DayOfWeek = DayOfWeek.Saturday) Or (Now.DayOfWeek = DayOfWeek.Sunday) Then
-            txtLog.Text &= "Weekend - not updating using Chart." & vbCrLf.ToString
+            txtLog.Text &= "Weekend - not updating using Chart." & vbCrLf
             Return
         End If
 
         If Now.TimeOfDay.TotalMinutes > 1080 Then
-            txtLog.Text &= "After 1800 - not updating using Chart" & vbCrLf.ToString
+            txtLog.Text &= "After 1800 - not updating using Chart" & vbCrLf
             Return
         End If
         RefreshShareCodes()
 
         For Each symbol In ShareCodes
             Try
-                Dim trimmedSymbol As String = symbol.Trim
                 ' InStr matches any substring of this list. For example "stx" or "green" are
                 ' skipped as well as the three full codes.
-                Dim skipPosition As Integer = InStr("bgreen,stx40,stxfin", symbol.ToLower)
-                If skipPosition > 0 Then GoTo Skip
+                If InStr("bgreen,stx40,stxfin", symbol.ToLower) > 0 Then GoTo Skip
                 If CBVerbose.Checked Then
-                    LogEvent("Updating " & symbol.ToString)
+                    LogEvent("Updating " & symbol)
                 End If
                 Dim srcThisURL As String = srcURLChart & symbol.Trim & "&numprices=2"
 
@@ -595,10 +588,7 @@ Skip:
     ''' This requests 260 prices per symbol and inserts each row through usp_InsertHistoricalPrice.
     ''' </summary>
     Private Sub UpdateHistoricalPricesChart()
-        Dim LastTradeDateTime As Short
-        Dim sCurrentPrice As String
         Dim symbol As String
-        Dim Line As String
 
         Dim Lines As String()
         Dim Values As String()
@@ -607,7 +597,7 @@ Skip:
             Try
                 symbol = symbol.Trim
                 If CBVerbose.Checked Then
-                    LogEvent("Updating " & symbol.ToString)
+                    LogEvent("Updating " & symbol)
                 End If
                 Dim srcThisURL As String = srcURLChart & symbol.Trim & "&numprices=260"
 
@@ -652,9 +642,8 @@ Skip:
         Else
             Return
         End If
-        txtLog.Text &= "Updating " & Symbol & " " & sDate & vbCrLf.ToString
+        txtLog.Text &= "Updating " & Symbol & " " & sDate & vbCrLf
         connection = New SqlConnection(sConnectionStringHistoricalWatchlist)
-        Dim sSQL As String = Nothing
         Dim command As SqlCommand = New SqlCommand
         command.CommandText = "usp_InsertHistoricalPrice"
         command.Connection = connection
@@ -681,23 +670,22 @@ Skip:
 
         ' Prices from the web page are written only on weekdays between 09:00 and 18:00.
         If (Now.DayOfWeek = DayOfWeek.Saturday) Or (Now.DayOfWeek = DayOfWeek.Sunday) Then
-            LogEvent("Weekend - not updating with webpage" & vbCrLf.ToString)
+            LogEvent("Weekend - not updating with webpage" & vbCrLf)
             Return
         End If
         If Now.TimeOfDay.TotalMinutes > 1080 Then
-            LogEvent("After 1800 - not updating with webpage" & vbCrLf.ToString)
+            LogEvent("After 1800 - not updating with webpage" & vbCrLf)
             Return
         End If
 
         If Now.TimeOfDay.TotalMinutes < 540 Then
-            LogEvent("Before 0900 - not updating with webpage" & vbCrLf.ToString)
+            LogEvent("Before 0900 - not updating with webpage" & vbCrLf)
             Return
         End If
 
         Try
 
-            Dim srcThisURL As String = srcURL
-            Dim objWebRequest As WebRequest = WebRequest.Create(srcThisURL)
+            Dim objWebRequest As WebRequest = WebRequest.Create(srcURL)
             If CBUseProxy.Checked Then
                 Dim prxInternet As New WebProxy(TBProxyServer.Text, Integer.Parse(TBProxyPort.Text))
                 prxInternet.Credentials = New NetworkCredential(TBUsername.Text, TBPassword.Text, TBDomain.Text)
@@ -715,12 +703,10 @@ Skip:
             myWebResponse.Close()
             Dim Lines As String()
             Dim Values As String()
-            Dim LastTradePrice, LastTradeVolume, HighPrice, LowPrice, CurrentlyApplicable As Integer
-            Dim LastTradeTime, symbol, ClosingPrice As String
+            Dim LastTradePrice, LastTradeVolume, HighPrice, LowPrice As Integer
+            Dim symbol As String
             Dim LastTradeDateTime As DateTime
             Lines = Data.Split(New Char() {Chr(13)})
-            If CBVerbose.Checked Then
-            End If
             ' An Integer conversion or a short line below throws to the outer Catch. That ends the
             ' loop, so the remaining lines in the response are not written.
             For Each Line As String In Lines
@@ -728,7 +714,7 @@ Skip:
                 symbol = Values(0).Trim
                 ' The length is taken before Trim, so a leftover LF alone (length 1) or a blank
                 ' trailing line is skipped.
-                If Values(0).ToString.Length < 3 Then
+                If Values(0).Length < 3 Then
                     ' dummy entry
                     GoTo LoopEnd
                 End If
@@ -845,7 +831,6 @@ LoopEnd:
 
 
         Dim success As Boolean = False
-        Dim aryError(4) As String
 
         Dim Filename As String = My.Settings.LogfileNameBase & YYYYMMDD() & ".log"
         Try
