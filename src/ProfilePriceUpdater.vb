@@ -314,7 +314,7 @@ Public Class ProfilePriceUpdater
                     command.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command.ExecuteNonQuery()
                     Dim command2 As SqlCommand = New SqlCommand(sSqlDelayed, connection)
-                    command.CommandType = CommandType.Text
+                    command2.CommandType = CommandType.Text
                     command2.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                     command2.Parameters.AddWithValue("@LastUpdated", CStr(Now))
                     command2.Parameters.AddWithValue("@Symbol", symbol.Trim)
@@ -424,8 +424,7 @@ Public Class ProfilePriceUpdater
                     command.Parameters.AddWithValue("@Symbol", symbol.Trim)
                     command.ExecuteNonQuery()
                     Dim command2 As SqlCommand = New SqlCommand(sSqlDelayed2, connection)
-                    command.CommandType = CommandType.Text
-                    command.CommandType = CommandType.Text
+                    command2.CommandType = CommandType.Text
                     command2.Parameters.AddWithValue("@ClosePrice", ToPrice(LastTradePrice))
                     command2.Parameters.AddWithValue("@LastUpdated", CStr(Now))
                     command2.Parameters.AddWithValue("@Symbol", symbol.Trim)
@@ -561,7 +560,7 @@ Public Class ProfilePriceUpdater
                     command2.ExecuteNonQuery()
                     Dim sSQL As String = "UPDATE JSEWatchlist SET LastTradePrice = @LastTradePrice, ClosePrice  = @ClosePrice, lastUpdated = @LastUpdated WHERE Symbol LIKE @Symbol;"
                     Dim command As SqlCommand = New SqlCommand(sSQL, connection)
-                    command2.CommandType = CommandType.Text
+                    command.CommandType = CommandType.Text
                     command.Parameters.AddWithValue("@LastTradePrice", ToPrice(sCurrentPrice))
                     command.Parameters.AddWithValue("@ClosePrice", ToPrice(LastPrice))
                     command.Parameters.AddWithValue("@LastUpdated", CStr(Now))
