@@ -5,7 +5,6 @@ Imports System.Data.SqlClient
 Imports System.Environment
 Imports System.Windows.Forms.MainMenu
 Imports System.Globalization
-Imports Microsoft.SqlServer.Management.Smo
 Imports Microsoft.SqlServer.Management.Common
 
 Public Class ProfilePriceUpdater
@@ -161,7 +160,6 @@ Public Class ProfilePriceUpdater
                 Try
                     Dim strScript As String = File.ReadAllText(fi.FullName)
                     connection = New SqlConnection(sConnectionStringiTradeAdmin)
-                    Dim server As Server = New Server(New ServerConnection(connection))
                     Dim serverconn As ServerConnection = New ServerConnection(connection)
                     ' SMO's ServerConnection accepts scripts with GO batch separators, which a
                     ' plain SqlCommand rejects.

@@ -29,12 +29,3 @@ Namespace Microsoft.SqlServer.Management.Common
     End Class
 
 End Namespace
-
-Namespace Microsoft.SqlServer.Management.Smo
-
-    Public Class Server
-        Public Sub New(ByVal serverConnection As Microsoft.SqlServer.Management.Common.ServerConnection)
-        End Sub
-    End Class
-
-End Namespace
